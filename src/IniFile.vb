@@ -15,7 +15,7 @@ Module IniFile
 
         ' The API writes a null-terminated value into the 255-space buffer. Only the text before
         ' the first null is kept, and the API cuts longer values to fit the buffer.
-        GetIni = Left$(Sbuffer, InStr(Sbuffer, Chr$(0)) - 1)
+        GetIni = Left$(Sbuffer, InStr(Sbuffer, Chr(0)) - 1)
     End Function
     'INIファイルに書き込む関数プロシージャ
     Public Sub PutIni(ByVal ApName As String, ByVal KeyName As String, ByVal Param As String, ByVal Filename As String)
