@@ -47,7 +47,7 @@ Public Class Form2
         DataGridView1.RowTemplate.HeaderCell = New dgvRowHeaderCell()
         For k As Integer = 0 To DataGridView1.ColumnCount - 1
             ' 列ヘッダー
-            DataGridView1.Columns(CounterI).HeaderCell = New dgvColumnHeaderCell()
+            DataGridView1.Columns(k).HeaderCell = New dgvColumnHeaderCell()
         Next
 
         Dim colStyle1 As DataGridViewCellStyle = DataGridView1.ColumnHeadersDefaultCellStyle
@@ -175,10 +175,10 @@ Public Class Form2
                     buf = tmp.Split(delim, StringSplitOptions.None)
                     Buffer1 = buf(0)
                     Buffer3 = buf(2)
-                    ' Rows with a blank third field carry no paper/LoTW choice yet. Their mark
+                    ' Rows with blank paper and LoTW fields carry no choice yet. Their mark
                     ' rejoins the collected marks. Tagged rows keep their whole line in ListBox3
                     ' and their mark in ListBox2.
-                    If Trim(Buffer3) = "" Then
+                    If Trim(buf(1)) = "" And Trim(Buffer3) = "" Then
                         ' mark のみはリストボックスへ
                         ListBox1.Items.Add(Buffer1)
                     Else
@@ -239,6 +239,7 @@ Public Class Form2
             Next
         End Using
         MessageBox.Show("qsl_rcvd_mark.csv 作 成 終 了")
+        Call disp_csv_sub()
 
     End Sub
 
@@ -431,7 +432,11 @@ Public Class Form2
         End Sub
     End Class
     Private Sub ExitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitToolStripMenuItem.Click
-        ' Hiding keeps this instance and its grid contents for the next time it is shown.
-        Me.Hide()
+        ' Closing ends ShowDialog, so Form1 goes on; FormClosing saves the position first.
+        Me.Close()
+    End Sub
+
+    Private Sub Form2_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
+        save_posi_Form()
     End Sub
 End Class

@@ -197,10 +197,9 @@ Module Hamlog
 
         ' An impossible date or time in the log throws here and stops the whole export.
         d = New DateTime(ymd_num(0), ymd_num(1), ymd_num(2), hms_num(0), hms_num(1), hms_num(2))
-        ' A DateTime built here has an unspecified kind, so ConvertTimeToUtc treats it as the
-        ' machine's local time. The 9-hour shift happens only when Windows runs on Japan time; for
-        ' example, 2023/05/01 08:30 becomes 2023/04/30 23:30 and the date moves back a day.
-        Dim d2 As DateTime = TimeZoneInfo.ConvertTimeToUtc(d)
+        ' Japan time is UTC+9 with no daylight saving, whatever the machine's zone; for example,
+        ' 2023/05/01 08:30 becomes 2023/04/30 23:30 and the date moves back a day.
+        Dim d2 As DateTime = d.AddHours(-9)
         ymd_utc = Format(d2, "yyyy/MM/dd")
         hhmm_utc = Format(d2, "HH:mm")
     End Sub
@@ -408,7 +407,7 @@ Module Hamlog
         ' The ADIF length is the character count of the value, so JA1ABC becomes <CALL:6>JA1ABC.
         CALL_a = "<CALL:" & Len(Calls_c).ToString & ">" & Calls_c & " "
         QSO_DATE_a = "<QSO_DATE:8>" & ymd_utc & " "
-        TIME_ON_a = "<TIME_ON:6>" & hhmm_utc & " "
+        TIME_ON_a = "<TIME_ON:" & Len(hhmm_utc).ToString & ">" & hhmm_utc & " "
         RST_SENT_a = "<RST_SENT:" & Len(his_c).ToString & ">" & his_c & " "
         RST_RCVD_a = "<RST_RCVD:" & Len(my_c).ToString & ">" & my_c & " "
 
