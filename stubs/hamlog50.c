@@ -17,9 +17,11 @@ typedef struct {
 int dbf_open(const char *s, DbfHandle *d)
 {
     DBFHandle dbf = hdb_open(s);
-    d->Rcount = dbf != NULL ? DBFGetRecordCount(dbf) : 0;
-    if (dbf == NULL)
+    if (dbf == NULL) {
+        d->Rcount = 0;
         return -1;
+    }
+    d->Rcount = DBFGetRecordCount(dbf);
     DBFClose(dbf);
     return 0;
 }
