@@ -272,7 +272,9 @@ Public Class Form2
 
     Private Sub DataGridView1_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles DataGridView1.MouseDoubleClick
         ' write_flag 1 writes a star into the current cell and 0 clears it. It is set only by the
-        ' two radio buttons.
+        ' two radio buttons. The edit that disp_csv_sub began ends first, so that its editor's old
+        ' text is not committed over the new value when the next cell is clicked.
+        DataGridView1.EndEdit()
         If write_flag = 1 Then              ' 書き込みモードなら
             ' The padded star only affects display. Saving trims it.
             DataGridView1.CurrentCell.Value = "    *"

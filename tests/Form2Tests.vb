@@ -26,10 +26,15 @@ Public Class Form2Tests
               steps.Concat({Sub() OpenForm(Of hamlog2adif.Form2)().ExitToolStripMenuItem.PerformClick()}).ToArray())
     End Sub
 
+    ' Makes on the grid, at the cell, the calls a real double-click makes: down, up and click, then
+    ' down with two clicks, up and the double-click.
     Private Sub DoubleClick(row As Integer, column As Integer)
-        Grid().CurrentCell = Grid()(column, row)
-        GetType(Control).GetMethod("OnMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
-            Invoke(Grid(), {New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0)})
+        Dim cell = Grid().GetCellDisplayRectangle(column, row, False)
+        For Each [call] In {"OnMouseDown 1", "OnMouseUp 1", "OnClick 1", "OnMouseClick 1", "OnMouseDown 2", "OnMouseUp 2", "OnDoubleClick 2", "OnMouseDoubleClick 2"}
+            Dim name = [call].Split(" "c)
+            GetType(DataGridView).GetMethod(name(0), Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+                Invoke(Grid(), {New MouseEventArgs(MouseButtons.Left, CInt(name(1)), cell.X + 5, cell.Y + 5, 0)})
+        Next
     End Sub
 
     <Test>
@@ -45,18 +50,14 @@ Public Class Form2Tests
     End Sub
 
     <Test>
-    Public Sub DoubleClickWritesAStarAndThenClearsIt()
-        Dim written, cleared As Object
-        OpenMarks({"J *"}, {"mark,paper,LoTW", "*, , "},
-                  Sub()
-                      DoubleClick(0, 1)
-                      written = Grid()(1, 0).Value
-                      OpenForm(Of hamlog2adif.Form2)().RadioButton2.PerformClick()
-                      DoubleClick(0, 1)
-                      cleared = Grid()(1, 0).Value
-                  End Sub)
-        Assert.That(written, Iz.EqualTo("    *"))
-        Assert.That(cleared, Iz.EqualTo(""))
+    Public Sub DoubleClicksOnOneCellAfterAnotherWriteAndClearStars()
+        OpenMarks({"J *"}, {"mark,paper,LoTW", "*, , ", "L,*, "},
+                  Sub() DoubleClick(0, 1),
+                  Sub() DoubleClick(0, 2),
+                  Sub() OpenForm(Of hamlog2adif.Form2)().RadioButton2.PerformClick(),
+                  Sub() DoubleClick(1, 1),
+                  Sub() OpenForm(Of hamlog2adif.Form2)().SaveToolStripMenuItem.PerformClick())
+        Assert.That(File.ReadAllLines(Marks(), Encoding.GetEncoding("Shift_JIS")).Skip(1), Iz.EqualTo({"*,*,*", "L,,"}))
     End Sub
 
     <Test>
