@@ -30,10 +30,12 @@ Public Class Form2Tests
     ' down with two clicks, up and the double-click.
     Private Sub DoubleClick(row As Integer, column As Integer)
         Dim cell = Grid().GetCellDisplayRectangle(column, row, False)
-        For Each [call] In {"OnMouseDown 1", "OnMouseUp 1", "OnClick 1", "OnMouseClick 1", "OnMouseDown 2", "OnMouseUp 2", "OnDoubleClick 2", "OnMouseDoubleClick 2"}
-            Dim name = [call].Split(" "c)
-            GetType(DataGridView).GetMethod(name(0), Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
-                Invoke(Grid(), {New MouseEventArgs(MouseButtons.Left, CInt(name(1)), cell.X + 5, cell.Y + 5, 0)})
+        For Each clicks In {1, 2}
+            Dim at As New MouseEventArgs(MouseButtons.Left, clicks, cell.X + 5, cell.Y + 5, 0)
+            For Each name In If(clicks = 1, {"OnMouseDown", "OnMouseUp", "OnClick", "OnMouseClick"},
+                                            {"OnMouseDown", "OnMouseUp", "OnDoubleClick", "OnMouseDoubleClick"})
+                GetType(DataGridView).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grid(), {at})
+            Next
         Next
     End Sub
 
