@@ -358,7 +358,7 @@ Module Module1
     Public Declare Function dbf_rcount Lib "Hamlog50.dll" Alias "dbf_rcount" (ByRef d As DbfHandle) As Integer
     Public Declare Function SetDbsShare Lib "Hamlog50.dll" Alias "SetDbsShare" (ByVal i As Integer) As Boolean
 
-    Public Declare Sub Sleep Lib "kernel32" Alias "Sleep" (ByVal milliseconds As Long)
+    Public Declare Sub Sleep Lib "kernel32" Alias "Sleep" (ByVal milliseconds As Integer)
 
     Public rec_no_1st As Int32
     Public rec_no_last As Int32
