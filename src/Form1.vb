@@ -42,6 +42,9 @@ Public Class Form1
                 Button2.Enabled = False
                 QslRcvdToolStripMenuItem.Enabled = False
             End If
+        Else
+            Button2.Enabled = False
+            QslRcvdToolStripMenuItem.Enabled = False
         End If
     End Sub
 
@@ -107,6 +110,7 @@ Public Class Form1
 
                 Label4.Text = recno.ToString + " 件"
                 Button2.Enabled = True
+                QslRcvdToolStripMenuItem.Enabled = True
 
                 ' This saves the chosen path so the next start can restore it in Form1_Load.
                 ini_write()
@@ -144,10 +148,12 @@ Public Class Form1
 
     Private Sub save_posi_Form()
         ' The Integer values are stored as text here and turned back into numbers by Val on load.
-        Form1_Top = Me.Top
-        Form1_Left = Me.Left
-        Form1_Height = Me.Height
-        Form1_Width = Me.Width
+        ' A minimized window keeps its place and size in RestoreBounds.
+        Dim normal As Rectangle = If(Me.WindowState = FormWindowState.Minimized, Me.RestoreBounds, Me.Bounds)
+        Form1_Top = normal.Top
+        Form1_Left = normal.Left
+        Form1_Height = normal.Height
+        Form1_Width = normal.Width
 
         fileName5 = strPath & "Form1_posi.ini"
 
@@ -163,13 +169,14 @@ Public Class Form1
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
 
         ' Disabling the form blocks clicks, including a second Button2 press, until both steps
-        ' below have returned.
+        ' below have returned or thrown.
         Me.Enabled = False
-
-        read_mas_sub()
-        conv_hdb_to_adif()
-
-        Me.Enabled = True
+        Try
+            read_mas_sub()
+            conv_hdb_to_adif()
+        Finally
+            Me.Enabled = True
+        End Try
     End Sub
 
 

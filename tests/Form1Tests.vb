@@ -41,10 +41,11 @@ Public Class Form1Tests
     End Sub
 
     <Test>
-    Public Sub BrowseChoosesTheLogAndSavesItsPath()
+    Public Sub FirstStartDisablesConvertAndQslMarksUntilBrowseChoosesTheLog()
         Dim log = MakeLog({"JA1ABC", "23/05/01", "08:30J", "599", "599", "7.025", "CW", "100", "PM95", "J *"},
                           {"W1AW", "23/05/01", "23:30U", "599", "599", "14.074", "FT8", "K", "FN31", "JEL"})
         Form1.Show()
+        Assert.That(Form1.Button2.Enabled Or Form1.QslRcvdToolStripMenuItem.Enabled, Iz.False)
         Drive(AddressOf Form1.Button1.PerformClick,
               Sub()
                   Dim dialog = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.Text = "Open")
@@ -54,7 +55,7 @@ Public Class Form1Tests
         Assert.That(Form1.TextBox1.Text, Iz.EqualTo(log))
         Assert.That(Form1.TextBox2.Text, Iz.EqualTo(ProgramFile("Hamlog.adi")))
         Assert.That(Form1.Label4.Text, Iz.EqualTo("2 件"))
-        Assert.That(Form1.Button2.Enabled, Iz.True)
+        Assert.That(Form1.Button2.Enabled And Form1.QslRcvdToolStripMenuItem.Enabled, Iz.True)
         Assert.That(File.ReadAllText(ProgramFile("hamlog2adif.ini")), Does.Contain("hamlogpath=" & log))
     End Sub
 
