@@ -33,7 +33,8 @@ Public Class Form2
         RadioButton2.Checked = False
         RadioButton2.ForeColor = Color.Black
 
-        Call disp_csv_sub()
+        ' Before 取得 has made qsl_rcvd_mark.csv, the window opens with an empty grid.
+        If File.Exists(in_file_disp) = True Then Call disp_csv_sub()
     End Sub
 
 
@@ -69,7 +70,7 @@ Public Class Form2
         '入力ファイルを1行ずつ読み込んで表示
         Using parser As New _
         Microsoft.VisualBasic.FileIO.TextFieldParser(in_file_disp, _
-            System.Text.Encoding.GetEncoding("UTF-8"))
+            System.Text.Encoding.Default)
 
             parser.TextFieldType = FileIO.FieldType.Delimited
             parser.SetDelimiters(",")
@@ -273,8 +274,10 @@ Public Class Form2
     Private Sub DataGridView1_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles DataGridView1.MouseDoubleClick
         ' write_flag 1 writes a star into the current cell and 0 clears it. It is set only by the
         ' two radio buttons. The edit that disp_csv_sub began ends first, so that its editor's old
-        ' text is not committed over the new value when the next cell is clicked.
+        ' text is not committed over the new value when the next cell is clicked. A grid with no
+        ' rows has no current cell and nothing to mark.
         DataGridView1.EndEdit()
+        If DataGridView1.CurrentCell Is Nothing Then Exit Sub
         If write_flag = 1 Then              ' 書き込みモードなら
             ' The padded star only affects display. Saving trims it.
             DataGridView1.CurrentCell.Value = "    *"
@@ -400,10 +403,12 @@ Public Class Form2
     ''' The key names written here must match the ones load_posi_Form searches for.
     ''' </summary>
     Private Sub save_posi_Form()
-        Form2_Top = Me.Top                  ' フォームの見え位置
-        Form2_Left = Me.Left
-        Form2_Height = Me.Height            ' フォームの大きさ
-        Form2_Width = Me.Width
+        ' A minimized window keeps its place and size in RestoreBounds.
+        Dim normal As Rectangle = If(Me.WindowState = FormWindowState.Minimized, Me.RestoreBounds, Me.Bounds)
+        Form2_Top = normal.Top              ' フォームの見え位置
+        Form2_Left = normal.Left
+        Form2_Height = normal.Height        ' フォームの大きさ
+        Form2_Width = normal.Width
 
         fileName5 = strPath + "Form2_posi.ini"
         FileOpen(fileNo5, fileName5, OpenMode.Output)

@@ -15,12 +15,12 @@ Public Class Form2Tests
         Return OpenForm(Of hamlog2adif.Form2)().DataGridView1
     End Function
 
-    ' Opens the window over a log with these QSL fields and a table with these lines, and runs the
-    ' steps in it; the last step is 戻る, which must end the dialog.
+    ' Opens the window over a log with these QSL fields and a table with these lines (none: no
+    ' table yet), and runs the steps in it; the last step is 戻る, which must end the dialog.
     Private Sub OpenMarks(qslFields As String(), table As String(), ParamArray steps() As Action)
         hamlogpath = MakeLog(qslFields.Select(Function(qsl) {"JA1ABC", "23/05/01", "08:30J", "599", "599", "7.025", "CW", "100", "PM95", qsl}).ToArray())
         ini_write()
-        File.WriteAllLines(Marks(), table)
+        If table IsNot Nothing Then File.WriteAllLines(Marks(), table)
         Form1.Show()
         Drive(AddressOf Form1.QslRcvdToolStripMenuItem.PerformClick,
               steps.Concat({Sub() OpenForm(Of hamlog2adif.Form2)().ExitToolStripMenuItem.PerformClick()}).ToArray())
@@ -49,6 +49,15 @@ Public Class Form2Tests
         Assert.That(Messages, Iz.EqualTo({"qsl_rcvd_mark.csv 作 成 終 了"}))
         Assert.That(File.ReadAllLines(Marks()), Iz.EqualTo({"mark,paper,LoTW", "P,*,", "Q, ,*", "B,*,*", "*, , ", "L, , ", "U, , "}))
         Assert.That(shown, Iz.EqualTo({"P", "Q", "B", "*", "L", "U"}))
+    End Sub
+
+    <Test>
+    Public Sub WithoutATableTheWindowOpensAndGetThenSaveKeepsTheGatheredMarks()
+        OpenMarks({"J *", "JEL"}, Nothing,
+                  Sub() OpenForm(Of hamlog2adif.Form2)().GetToolStripMenuItem.PerformClick(),
+                  Sub() OpenForm(Of hamlog2adif.Form2)().SaveToolStripMenuItem.PerformClick())
+        Assert.That(Messages.First(), Iz.EqualTo("qsl_rcvd_mark.csv 作 成 終 了"))
+        Assert.That(File.ReadAllLines(Marks(), Encoding.GetEncoding("Shift_JIS")).Skip(1), Iz.EqualTo({"*,,", "L,,"}))
     End Sub
 
     <Test>
