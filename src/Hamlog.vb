@@ -69,106 +69,109 @@ Module Hamlog
 
 
         OpenStatus = HamlogOpen(ThreadSlot1, hamlogpath, 0)                          '「Hamlog mdf」のオープン指定 
-        ' Record numbers run from 1 to recno, and ProgressBar1_fp tracks recPos so Value never
-        ' drops below Minimum.
-        Form1.ProgressBar1.Minimum = 1
-        Form1.ProgressBar1.Maximum = recno
-        ProgressBar1_fp = 1
+        ' Finally releases the log, the DLL and the output file even when a record throws.
+        Try
+            ' Record numbers run from 1 to recno, and ProgressBar1_fp tracks recPos so Value never
+            ' drops below Minimum.
+            Form1.ProgressBar1.Minimum = 1
+            Form1.ProgressBar1.Maximum = recno
+            ProgressBar1_fp = 1
 
-        For recPos As Integer = 1 To recno
+            For recPos As Integer = 1 To recno
 
-            ' Clears every per-contact field so nothing from the previous record leaks in. A code
-            ' with no table row gives empty <DXCC:0> and <CONT:0> tags.
-            Call Write_adif_clear()
+                ' Clears every per-contact field so nothing from the previous record leaks in. A code
+                ' with no table row gives empty <DXCC:0> and <CONT:0> tags.
+                Call Write_adif_clear()
 
-            Form1.Label6.Text = "Hamlog.hdb 読み込み中 ．．．．．      " & recPos & " / " & recno
-            Form1.Label6.ForeColor = Color.Green
-            Form1.Label6.Refresh()
+                Form1.Label6.Text = "Hamlog.hdb 読み込み中 ．．．．．      " & recPos & " / " & recno
+                Form1.Label6.ForeColor = Color.Green
+                Form1.Label6.Refresh()
 
-            ReadStatus = THW_read(ThreadSlot1, recPos, 2)                            'ＴＨＷファイル を読み込む 
-            ' Fields 1 to 16 fill hdb_dat, and index 0 is never used.
-            For i As Integer = 1 To 16
-                THWVB_ReadBuffer(sb, 1000, ThreadSlot1, i)
-                tmp = sb.ToString()
-                hdb_dat(i) = Trim(fNullCut(tmp))
-            Next
+                ReadStatus = THW_read(ThreadSlot1, recPos, 2)                            'ＴＨＷファイル を読み込む 
+                ' Fields 1 to 16 fill hdb_dat, and index 0 is never used.
+                For i As Integer = 1 To 16
+                    THWVB_ReadBuffer(sb, 1000, ThreadSlot1, i)
+                    tmp = sb.ToString()
+                    hdb_dat(i) = Trim(fNullCut(tmp))
+                Next
 
-            Calls_c = hdb_dat(1)
-            ymd_c = hdb_dat(2)
-            hhmm_c = hdb_dat(3)
-            his_c = hdb_dat(4)
-            my_c = hdb_dat(5)
-            freq_c = hdb_dat(6)
-            mode_c = hdb_dat(7)
-            code_c = hdb_dat(8)
-            qsl_c = hdb_dat(10)
+                Calls_c = hdb_dat(1)
+                ymd_c = hdb_dat(2)
+                hhmm_c = hdb_dat(3)
+                his_c = hdb_dat(4)
+                my_c = hdb_dat(5)
+                freq_c = hdb_dat(6)
+                mode_c = hdb_dat(7)
+                code_c = hdb_dat(8)
+                qsl_c = hdb_dat(10)
 
-            ' Padding with three spaces makes position 3 always exist. A short or empty QSL field
-            ' yields a space, which can never equal a trimmed table mark, so it ends as N/N.
-            qsl_rcvd_mark = Mid(qsl_c & "   ", 3, 1)
-            mode_flag = 0
-            Select Case mode_c
-                Case "JT65" : mode_flag = 1
-                Case "JT65A" : mode_flag = 1
-                Case "JT9" : mode_flag = 1
-                Case "JT10" : mode_flag = 1
-                Case "T10" : mode_flag = 1
-                Case "FT8" : mode_flag = 1
-            End Select
+                ' Padding with three spaces makes position 3 always exist. A short or empty QSL field
+                ' yields a space, which can never equal a trimmed table mark, so it ends as N/N.
+                qsl_rcvd_mark = Mid(qsl_c & "   ", 3, 1)
+                mode_flag = 0
+                Select Case mode_c
+                    Case "JT65" : mode_flag = 1
+                    Case "JT65A" : mode_flag = 1
+                    Case "JT9" : mode_flag = 1
+                    Case "JT10" : mode_flag = 1
+                    Case "T10" : mode_flag = 1
+                    Case "FT8" : mode_flag = 1
+                End Select
 
-            Dim tmp1() As String = Split(hdb_dat(2), "/")
-            ' Two-digit year pivot: 98 becomes 1998, while 23 and 50 become 2023 and 2050.
-            If Val(tmp1(0)) > 50 Then
-                tmp1(0) = "19" & tmp1(0)
-                yy_c = "19"
-            Else
-                tmp1(0) = "20" & tmp1(0)
-                yy_c = "20"
-            End If
-            ' A time ending in "J" is Japan time and gets converted. Any other time is taken as
-            ' already UTC, with a trailing "U" removed below.
-            If Right(hdb_dat(3), 1) = "J" Then
-                ymd_jst = yy_c & hdb_dat(2)
-                ' Keeps "HH:MM" and drops the "J" suffix.
-                hhmm_jst = Left(hdb_dat(3), 5)
-                JST_to_UTC()
-            Else
-                ymd_utc = yy_c & ymd_c
+                Dim tmp1() As String = Split(hdb_dat(2), "/")
+                ' Two-digit year pivot: 98 becomes 1998, while 23 and 50 become 2023 and 2050.
+                If Val(tmp1(0)) > 50 Then
+                    tmp1(0) = "19" & tmp1(0)
+                    yy_c = "19"
+                Else
+                    tmp1(0) = "20" & tmp1(0)
+                    yy_c = "20"
+                End If
+                ' A time ending in "J" is Japan time and gets converted. Any other time is taken as
+                ' already UTC, with a trailing "U" removed below.
+                If Right(hdb_dat(3), 1) = "J" Then
+                    ymd_jst = yy_c & hdb_dat(2)
+                    ' Keeps "HH:MM" and drops the "J" suffix.
+                    hhmm_jst = Left(hdb_dat(3), 5)
+                    JST_to_UTC()
+                Else
+                    ymd_utc = yy_c & ymd_c
+                    ymd_utc = Replace(ymd_utc, "/", "")
+                    hhmm_utc = hhmm_c
+                    hhmm_utc = Replace(hhmm_utc, ":", "")
+                End If
+
+
+                ' Both paths end here with 8-digit and 4-digit strings, such as 2023/04/30 to 20230430
+                ' and 23:30 to 2330, as the fixed QSO_DATE:8 tag expects.
                 ymd_utc = Replace(ymd_utc, "/", "")
-                hhmm_utc = hhmm_c
                 hhmm_utc = Replace(hhmm_utc, ":", "")
-            End If
+                hhmm_utc = Replace(hhmm_utc, "U", "")
 
+                calls_chk = Calls_c
+                Call Check_JA_or_DX_sub()
+                ' The entity code is overridden before the lookups below, so the continent and DXCC
+                ' come from the 500A table rows.
+                If MyCheck_fp > 0 Then
+                    code_c = "500A"
+                End If
 
-            ' Both paths end here with 8-digit and 4-digit strings, such as 2023/04/30 to 20230430
-            ' and 23:30 to 2330, as the fixed QSO_DATE:8 tag expects.
-            ymd_utc = Replace(ymd_utc, "/", "")
-            hhmm_utc = Replace(hhmm_utc, ":", "")
-            hhmm_utc = Replace(hhmm_utc, "U", "")
+                ' Must run after the code_c override and before the write, because Write_adif reads
+                ' continent and DXCCno.
+                Call get_Continent_DXCCno_sub()
+                Call conv_hdb_to_adif_sub()
 
-            calls_chk = Calls_c
-            Call Check_JA_or_DX_sub()
-            ' The entity code is overridden before the lookups below, so the continent and DXCC
-            ' come from the 500A table rows.
-            If MyCheck_fp > 0 Then
-                code_c = "500A"
-            End If
+                Form1.ProgressBar1.Value = ProgressBar1_fp
+                ProgressBar1_fp = ProgressBar1_fp + 1
+            Next
+        Finally
+            ' Shutdown runs in the reverse order of the opening calls.
+            HamlogClose(ThreadSlot1, 0)
+            DoneHamlogDLL()
+            SetDbsShare(0)
 
-            ' Must run after the code_c override and before the write, because Write_adif reads
-            ' continent and DXCCno.
-            Call get_Continent_DXCCno_sub()
-            Call conv_hdb_to_adif_sub()
-
-            Form1.ProgressBar1.Value = ProgressBar1_fp
-            ProgressBar1_fp = ProgressBar1_fp + 1
-        Next
-
-        ' Shutdown runs in the reverse order of the opening calls.
-        HamlogClose(ThreadSlot1, 0)
-        DoneHamlogDLL()
-        SetDbsShare(0)
-
-        FileClose(fileNo2)
+            FileClose(fileNo2)
+        End Try
 
         Form1.Label6.Text = ""
         Form1.Label6.Refresh()
@@ -312,11 +315,12 @@ Module Hamlog
             freq_ = "5600"
 
         ElseIf freq_1 >= 10000 And freq_1 <= 10250 Then
-            band = "10100"
+            band_c = "3CM"
+            freq_ = "10100"
 
         Else
 
-            band = ""
+            band_c = ""
             freq_ = ""
         End If
     End Sub
@@ -326,79 +330,79 @@ Module Hamlog
         'hdb 変換表 thw_code ファイル呼び出し 
         FilePointer1 = 0
         fileName4 = strPath & "cty_dir.csv"
-        Dim sr As New System.IO.StreamReader _
+        Using sr As New System.IO.StreamReader _
                 (fileName4, System.Text.Encoding.Default)
-        Do While sr.Peek() <> -1
-            tmp = sr.ReadLine()
-            ' (setting) 行を , で分割する
-            Dim column() As String = tmp.Split(New String() {","}, _
-                            System.StringSplitOptions.None)
+            Do While sr.Peek() <> -1
+                tmp = sr.ReadLine()
+                ' (setting) 行を , で分割する
+                Dim column() As String = tmp.Split(New String() {","}, _
+                                System.StringSplitOptions.None)
 
-            ' Each line needs at least six columns: column 2 is the code and column 5 is the
-            ' continent. IndexOf returns the first match, so for a duplicate code the earliest row
-            ' wins.
-            Buffer1 = Trim(column(2))
-            Buffer2 = Trim(column(5))
-            thw_code_ary_csv.Add(Buffer1)
-            continent_ary_csv.Add(Buffer2)
+                ' Each line needs at least six columns: column 2 is the code and column 5 is the
+                ' continent. IndexOf returns the first match, so for a duplicate code the earliest row
+                ' wins.
+                Buffer1 = Trim(column(2))
+                Buffer2 = Trim(column(5))
+                thw_code_ary_csv.Add(Buffer1)
+                continent_ary_csv.Add(Buffer2)
 
-            FilePointer1 = FilePointer1 + 1
-        Loop
-        sr.Close()
+                FilePointer1 = FilePointer1 + 1
+            Loop
+        End Using
         ' Holds the last index, which is the row count minus 1.
         ary_csv_rec = FilePointer1 - 1
 
         'hdb 変換表 thw_code ファイル呼び出し 
         FilePointer2 = 0
         fileName4 = strPath & "ctydat2thwcode.mas"
-        Dim sr2 As New System.IO.StreamReader _
-                (fileName4, System.Text.Encoding.Default)
-        Do While sr2.Peek() <> -1
-            tmp = sr2.ReadLine()
-            ' (setting) 行を , で分割する
-            Dim column() As String = tmp.Split(New String() {","}, _
-                            System.StringSplitOptions.None)
+        Using sr2 As New System.IO.StreamReader _
+                    (fileName4, System.Text.Encoding.Default)
+            Do While sr2.Peek() <> -1
+                tmp = sr2.ReadLine()
+                ' (setting) 行を , で分割する
+                Dim column() As String = tmp.Split(New String() {","}, _
+                                System.StringSplitOptions.None)
 
-            ' Column 1 is the code and column 2 is the DXCC number, kept at matching indexes
-            ' across the two lists.
-            Buffer1 = Trim(column(1))      'thw_code
-            Buffer2 = Trim(column(2))      'dxcc_no
-            thw_code_ary_mas.Add(Buffer1)
-            dxcc_no_ary_mas.Add(Buffer2)
-            FilePointer2 = FilePointer2 + 1
-        Loop
-        sr2.Close()
+                ' Column 1 is the code and column 2 is the DXCC number, kept at matching indexes
+                ' across the two lists.
+                Buffer1 = Trim(column(1))      'thw_code
+                Buffer2 = Trim(column(2))      'dxcc_no
+                thw_code_ary_mas.Add(Buffer1)
+                dxcc_no_ary_mas.Add(Buffer2)
+                FilePointer2 = FilePointer2 + 1
+            Loop
+        End Using
         ary_mas_rec = FilePointer2 - 1
 
         'フラグ パスファイルから 変換表呼び出し 
-        Dim sr3 As New System.IO.StreamReader _
+        Using sr3 As New System.IO.StreamReader _
             (strPath & "qsl_rcvd_mark.csv", System.Text.Encoding.Default)
 
-        Do While sr3.Peek() <> -1
-            tmp = sr3.ReadLine()
-            ' (setting) 行を , で分割する
-            Dim column() As String = tmp.Split(New String() {","},
-                        System.StringSplitOptions.None)
-            Buffer1 = Trim(column(0))
-            Buffer2 = Trim(column(1))
-            Buffer3 = Trim(column(2))
-            ' Column 1 set means paper, column 2 set means LoTW, and both set means the mark goes
-            ' into all three lists. A row with both empty is ignored, and every row needs at least
-            ' three columns.
-            If Buffer2 <> "" And Buffer3 = "" Then
-                paper_qsl_rcvd_mark_ary_csv.Add(Buffer1)
+            Do While sr3.Peek() <> -1
+                tmp = sr3.ReadLine()
+                ' (setting) 行を , で分割する
+                Dim column() As String = tmp.Split(New String() {","},
+                            System.StringSplitOptions.None)
+                Buffer1 = Trim(column(0))
+                Buffer2 = Trim(column(1))
+                Buffer3 = Trim(column(2))
+                ' Column 1 set means paper, column 2 set means LoTW, and both set means the mark goes
+                ' into all three lists. A row with both empty is ignored, and every row needs at least
+                ' three columns.
+                If Buffer2 <> "" And Buffer3 = "" Then
+                    paper_qsl_rcvd_mark_ary_csv.Add(Buffer1)
 
-            ElseIf Buffer2 = "" And Buffer3 <> "" Then
-                lotw_qsl_rcvd_mark_ary_csv.Add(Buffer1)
+                ElseIf Buffer2 = "" And Buffer3 <> "" Then
+                    lotw_qsl_rcvd_mark_ary_csv.Add(Buffer1)
 
-            ElseIf Buffer2 <> "" And Buffer3 <> "" Then
-                paper_qsl_rcvd_mark_ary_csv.Add(Buffer1)
-                lotw_qsl_rcvd_mark_ary_csv.Add(Buffer1)
-                paper_lotw_qsl_rcvd_mark_ary_csv.Add(Buffer1)
+                ElseIf Buffer2 <> "" And Buffer3 <> "" Then
+                    paper_qsl_rcvd_mark_ary_csv.Add(Buffer1)
+                    lotw_qsl_rcvd_mark_ary_csv.Add(Buffer1)
+                    paper_lotw_qsl_rcvd_mark_ary_csv.Add(Buffer1)
 
-            End If
-        Loop
-        sr3.Close()
+                End If
+            Loop
+        End Using
 
     End Sub
 
@@ -412,6 +416,11 @@ Module Hamlog
         RST_RCVD_a = "<RST_RCVD:" & Len(my_c).ToString & ">" & my_c & " "
 
         BAND_a = "<BAND:" & Len(band_c).ToString & ">" & band_c & " "
+        ' A satellite pair gives its uplink band as BAND and its downlink band as BAND_RX.
+        If satellite_flag = 1 Then
+            BAND_a = "<BAND:" & Len(band_sat).ToString & ">" & band_sat & " "
+            BAND_RX_a = "<BAND_RX:" & Len(band_rx).ToString & ">" & band_rx & " "
+        End If
         FREQ_a = "<FREQ:" & Len(freq_c).ToString & ">" & freq_c & " "
         MODE_a = "<MODE:" & Len(mode_c).ToString & ">" & mode_c & " "
 
@@ -429,7 +438,7 @@ Module Hamlog
         End If
 
         adif_tmp1 = CALL_a & QSO_DATE_a & TIME_ON_a & RST_SENT_a & RST_RCVD_a
-        adif_tmp2 = BAND_a & FREQ_a & MODE_a
+        adif_tmp2 = BAND_a & BAND_RX_a & FREQ_a & MODE_a
         adif_tmp3 = DXCC_a & CONT_a & QSL_RCVD_a & "<EOR>"
 
         PrintLine(fileNo2, adif_tmp1 & adif_tmp2 & adif_tmp3)
@@ -455,6 +464,9 @@ Module Hamlog
         satellite_flag = 0
         band_c = ""
         band_sat = ""
+        band_rx = ""
+        freq_l_s = ""
+        freq_r_s = ""
         continent = ""
         DXCCno = ""
         QSL_RCVD_a = ""

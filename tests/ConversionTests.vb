@@ -23,7 +23,8 @@ Public Class ConversionTests
                            {"W1AW", "23/05/01", "23:30U", "599", "599", "14.074", "FT8", "K", "FN31", "JEL"},
                            {"VK2XX", "23/05/02", "10:05U", "59", "59", "144.2", "SSB", "VK", "QF56", "JEB"},
                            {"8N1AQ", "98/12/31", "23:59J", "59", "59", "432.1", "FM", "100", "PM95", "JEU"},
-                           {"JS6XYZ", "23/05/03", "09:00J", "59", "59", "1.9", "CW", "100", "PL36", "J"})
+                           {"JS6XYZ", "23/05/03", "09:00J", "59", "59", "1.9", "CW", "100", "PL36", "J"},
+                           {"JA1SAT", "23/05/04", "12:00U", "59", "59", "145/29", "SSB", "100", "PM95", "J"})
         Assert.That(adif, Iz.EqualTo({
             "<ADIF_VER:1>3",
             "ADIF Export from hamlog2adif.exe   Version 0.01",
@@ -35,7 +36,8 @@ Public Class ConversionTests
             "<CALL:4>W1AW <QSO_DATE:8>20230501 <TIME_ON:4>2330 <RST_SENT:3>599 <RST_RCVD:3>599 <BAND:3>20M <FREQ:6>14.074 <MODE:3>FT8 <DXCC:3>291 <CONT:2>NA <QSL_RCVD:1>N  <LOTW_QSL_RCVD:1>Y <EOR>",
             "<CALL:5>VK2XX <QSO_DATE:8>20230502 <TIME_ON:4>1005 <RST_SENT:2>59 <RST_RCVD:2>59 <BAND:2>2M <FREQ:5>144.2 <MODE:3>SSB <DXCC:0> <CONT:0> <QSL_RCVD:1>Y  <LOTW_QSL_RCVD:1>Y <EOR>",
             "<CALL:5>8N1AQ <QSO_DATE:8>19981231 <TIME_ON:4>1459 <RST_SENT:2>59 <RST_RCVD:2>59 <BAND:4>70CM <FREQ:5>432.1 <MODE:2>FM <DXCC:3>339 <CONT:2>AS <EOR>",
-            "<CALL:6>JS6XYZ <QSO_DATE:8>20230503 <TIME_ON:4>0000 <RST_SENT:2>59 <RST_RCVD:2>59 <BAND:4>160M <FREQ:3>1.9 <MODE:2>CW <DXCC:3>339 <CONT:2>AS <EOR>"}))
+            "<CALL:6>JS6XYZ <QSO_DATE:8>20230503 <TIME_ON:4>0000 <RST_SENT:2>59 <RST_RCVD:2>59 <BAND:4>160M <FREQ:3>1.9 <MODE:2>CW <DXCC:3>339 <CONT:2>AS <EOR>",
+            "<CALL:6>JA1SAT <QSO_DATE:8>20230504 <TIME_ON:4>1200 <RST_SENT:2>59 <RST_RCVD:2>59 <BAND:2>2M <BAND_RX:3>10M <FREQ:6>145/29 <MODE:3>SSB <DXCC:3>339 <CONT:2>AS <EOR>"}))
     End Sub
 
     <Test>
