@@ -58,7 +58,7 @@ Public Class Form2
 
         '列（フィールド）名を設定
         Dim buf As String = "rcvd,紙,LoTW"
-        Dim delim() As Char = {CType(",", Char)}
+        Dim delim() As Char = {","c}
         Dim fields() As String = buf.Split(delim)
 
         For k As Integer = 0 To 2
