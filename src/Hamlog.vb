@@ -181,7 +181,7 @@ Module Hamlog
         Form1.Label5.Refresh()
 
         ' Returns the bar to its minimum of 1, not 0.
-        Form1.ProgressBar1.Value = 1
+        Form1.ProgressBar1.Value = Form1.ProgressBar1.Minimum
     End Sub
 
     Public Sub JST_to_UTC()
