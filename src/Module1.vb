@@ -423,9 +423,9 @@ Module Module1
     ''' </summary>
     Public Function fNullCut(ByRef myString As String) As String
         Dim MyData As String
-        Dim probe As Integer = InStr(myString, Chr(0))
-        If probe > 0 Then
-            MyData = Microsoft.VisualBasic.Left(myString, probe - 1)
+        Dim nullPos As Integer = InStr(myString, Chr(0))
+        If nullPos > 0 Then
+            MyData = Microsoft.VisualBasic.Left(myString, nullPos - 1)
         Else
             MyData = myString
         End If
